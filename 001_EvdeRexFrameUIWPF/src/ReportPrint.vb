@@ -316,7 +316,7 @@ Public Class ReportPrintBaseLogic(Of T)
     ''' ReportTitle.
     ''' </summary>
     Private DEFAULT_REPORT_TITLE As String = "Print"
-    Private reportSourceList As ReportDataSourceList
+    Protected reportSourceList As ReportDataSourceList
     Protected m_ReportProvider As IReportProvider
     Protected m_PrintDate As Date
     Protected m_PrinterName As String
