@@ -461,6 +461,60 @@ Public Class TelematicoLiquidazioneIvaLogic
 	End Function
 
 
+	''' <summary>
+	''' Il frontespizio del modello da stampare: i flag come "X", la data dell'impegno in giorno, mese e
+	''' anno, i codici come numeri, vuoto cio' che non e' impostato.
+	''' </summary>
+	Public Function GetFrontespizioPrint() As IList(Of FrontespizioTelematicoIvaPrint)
+		Dim parteDataImpegno = Function(formato As String) If(DataImpegno = Date.MinValue, String.Empty, DataImpegno.ToString(formato))
+		Return New List(Of FrontespizioTelematicoIvaPrint) From {New FrontespizioTelematicoIvaPrint With {
+			.CodiceFiscale = CodiceFiscale,
+			.AnnoImposta = AnnoImposta,
+			.PartitaIva = PartitaIva,
+			.PartitaIvaControllante = PartitaIvaControllante,
+			.UltMese = If(UltimoMese = 0, String.Empty, UltimoMese.ToString()),
+			.LiqGruppo = If(LiquidazioneGruppo, "X", String.Empty),
+			.CodFisDichiarante = CFDichiarante,
+			.CodCarica = If(CodiceCarica = eCodiceCarica.Nessuno, String.Empty, CInt(CodiceCarica).ToString()),
+			.CodFisSocDic = CodiceFiscaleSocietaDichiarante,
+			.Firma = If(FirmaDichiarante, "X", String.Empty),
+			.CodFisIncaricato = CFIncaricato,
+			.ImpegnoPres = If(ImpegnoPresentazione = 0, String.Empty, CInt(ImpegnoPresentazione).ToString()),
+			.GgDataImp = parteDataImpegno("dd"),
+			.MmDataImp = parteDataImpegno("MM"),
+			.AaDataImp = parteDataImpegno("yyyy"),
+			.FirmaIncaricato = If(FirmaIncaricato, "X", String.Empty)}}
+	End Function
+
+	''' <summary>
+	''' I moduli da stampare, numerati da 1 nell'ordine della lista, con i righi VP1-VP14.
+	''' </summary>
+	Public Function GetModuliPrint() As IList(Of ModuliTelematicoIvaPrint)
+		Return ListaModuli.Select(Function(m, i) New ModuliTelematicoIvaPrint With {
+			.CodiceFiscale = CodiceFiscale,
+			.ModuloNumero = i + 1,
+			.VP1Mese = m.Mese,
+			.VP1Trimestre = m.Trimestre,
+			.SubFornitura = m.SubFornitura,
+			.EventiEccezionali = If(m.EventiEccezionali = "0", String.Empty, m.EventiEccezionali),
+			.VP2 = m.TotaleOperazioniAttive,
+			.VP3 = m.TotaleOperazioniPassive,
+			.VP4 = m.IvaEsigibile,
+			.VP5 = m.IvaDetratta,
+			.VP6Dovuta = m.IvaDovuta,
+			.VP6Credito = m.IvaCredito,
+			.VP7 = m.DebitoPrecedente,
+			.VP8 = m.CreditoPeriodoPrecedente,
+			.VP9 = m.CreditoAnnoPrecedente,
+			.VP10 = m.VersamentiAutoUE,
+			.VP11 = m.CreditiImposta,
+			.VP12 = m.InteressiDovuti,
+			.VP13 = m.Acconto,
+			.VP14Versare = m.ImportoDaVersare,
+			.VP14Credito = m.ImportoACredito}).ToList()
+	End Function
+
+
 	Public Function Arrotonda(ByVal PrmValoreDaArrotondare As Double, ByVal PrmNumDec As Integer, Optional ByVal PrmImportoArrotondamento As Object = Nothing) As Double
 
 		Dim stepArrotondamento As Decimal

@@ -50,7 +50,7 @@ Public Class TelematicoLiquidazioneIvaLogicPrint
   Protected Overrides Function OnAssignReportName() As String
     ' The report file is read from the application's base directory, so it must be deployed beside
     ' the executable.
-    Return AppDomain.CurrentDomain.BaseDirectory + "ComunicazioneModelloLiquidazioneIva.rpt"
+    Return IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "ComunicazioneModelloLiquidazioneIva.rpt")
   End Function
 
   Protected Overrides Sub OnAssignReportSettings()

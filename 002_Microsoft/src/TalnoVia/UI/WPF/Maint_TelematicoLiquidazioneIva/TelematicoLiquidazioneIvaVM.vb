@@ -11,16 +11,22 @@ Namespace TalnoVia.UI.WPF.Maint_TelematicoLiquidazioneIva
 
         Public Shared PROP_ImportoVersamentiAutoUE As String = "ImportoVersamentiAutoUE"
         Public Shared PROP_CurrentItemModule As String = "CurrentItemModule"
+        Public Shared PROP_PrinterName As String = "PrinterName"
+        Public Shared PROP_NumeroCopie As String = "NumeroCopie"
 
         Private _page As TelematicoLiquidazioneIva_Page
         Private _logic As TelematicoLiquidazioneIvaLogic
         Private _currentItemModule As ModuliTelematicoLiquidazioneIva
+        Private _printerName As String
+        Private _numeroCopie As Integer = 1
 
         Public Sub New(ByVal page As TelematicoLiquidazioneIva_Page)
             _page = page
             _logic = New TelematicoLiquidazioneIvaLogic
             _logic.GetLiquidazioni(Common.Anno, Common.Trimestre)
             CommandExit = New CommandRelay(AddressOf commandExitExecute, Nothing)
+            CommandSelectPrinter = New CommandRelay(AddressOf commandSelectPrinterExecute, Nothing)
+            CommandPrint = New CommandRelay(AddressOf commandPrintExecute, Function(p) Not String.IsNullOrEmpty(PrinterName))
         End Sub
 
         Public ReadOnly Property Titolo As String
@@ -114,7 +120,59 @@ Namespace TalnoVia.UI.WPF.Maint_TelematicoLiquidazioneIva
 
 #End Region
 
+#Region " Stampa "
+
+        Public Property PrinterName As String
+            Get
+                Return _printerName
+            End Get
+            Set(ByVal value As String)
+                _printerName = value
+                RaisePropertyChanged(PROP_PrinterName)
+                CommandPrint.OnCanExecuteChanged()
+            End Set
+        End Property
+
+        Public Property NumeroCopie As Integer
+            Get
+                Return _numeroCopie
+            End Get
+            Set(ByVal value As Integer)
+                _numeroCopie = value
+                RaisePropertyChanged(PROP_NumeroCopie)
+            End Set
+        End Property
+
+#End Region
+
 #Region " Comandi "
+
+        Public Property CommandSelectPrinter As ICommandAncestor
+        Public Property CommandPrint As ICommandAncestor
+
+        ''' <summary>
+        ''' Sceglie la stampante: Annulla lascia quella scelta prima.
+        ''' </summary>
+        Private Function commandSelectPrinterExecute(ByVal parameter As Object) As Object
+            Dim win As New PrinterTextOptions_Win
+            win.Owner = Window.GetWindow(_page)
+            win.Init(False, False, "Maint_TelematicoLiquidazioneIva", Titolo)
+            win.ShowDialog()
+            Dim stampante As String = Nothing
+            win.GetOutputInfo(stampante)
+            If Not String.IsNullOrEmpty(stampante) Then PrinterName = stampante
+            Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' Stampa il modello di comunicazione sulla stampante scelta.
+        ''' </summary>
+        Private Function commandPrintExecute(ByVal parameter As Object) As Object
+            Using logicPrint As New TelematicoLiquidazioneIvaLogicPrint(_logic.GetFrontespizioPrint(), _logic.GetModuliPrint(), Titolo, PrinterName, NumeroCopie)
+                ReportPrintHelper.PrintReport(logicPrint, False, True, Window.GetWindow(_page))
+            End Using
+            Return Nothing
+        End Function
 
         Public Property CommandExit As ICommandAncestor
 
