@@ -8,7 +8,7 @@ Friend Module Liquidazioni
     Friend Const Testata As String = "RSSMRA80A01H501U;2018;01234567897;;12;;BNCLRA85M41F205C;1;;X;12345678903;1;15;02;2019;X;;"
     ''' <summary>A later row's header columns, which the logic ignores.</summary>
     Friend Const AltraTestata As String = "BNCLRA85M41F205C;2017;12345678903;;;X;;;;;;;;;;;;"
-    Friend Const Gennaio As String = "1;;;;1000,00;800,00;220,00;100,00;120,00;0;0;0;0;0;0;5,00;0;;;"
+    Friend Const Gennaio As String = "1;;;;1234,56;800,00;220,00;100,00;120,00;0;0;0;0;0;0;5,00;0;;;1"
     Friend Const QuartoTrimestre As String = ";4;X;9;3000,00;2500,00;660,00;900,00;0;-240,00;0;-50,00;0;0;0;10,00;100,00;;;2"
 
     Friend Function Carica(ParamArray moduli As String()) As TelematicoLiquidazioneIvaLogic

@@ -16,7 +16,7 @@ Public Class StampaTests
         Assert.Equal(2, printed.Count(Function(l) l = "Report ComunicazioneModelloLiquidazioneIva"))
         Assert.Equal(2, printed.Count(Function(l) l = "CodiceFiscale=RSSMRA80A01H501U; AnnoImposta=2018; PartitaIva=01234567897; PartitaIvaControllante=; UltMese=12; LiqGruppo=; " &
             "CodFisDichiarante=BNCLRA85M41F205C; CodCarica=1; CodFisSocDic=; Firma=X; CodFisIncaricato=12345678903; ImpegnoPres=1; GgDataImp=15; MmDataImp=02; AaDataImp=2019; FirmaIncaricato=X"))
-        Assert.Equal(2, printed.Count(Function(l) l.Contains("ModuloNumero=1; VP1Mese=1;") AndAlso l.Contains("; VP2=1000; ") AndAlso l.EndsWith("VP14Credito=0; VP14Versare=120")))
+        Assert.Equal(2, printed.Count(Function(l) l.Contains("ModuloNumero=1; VP1Mese=1;") AndAlso l.Contains("; VP2=1234,56; ") AndAlso l.EndsWith("VP14Credito=0; VP14Versare=120")))
         Assert.Equal(2, printed.Count(Function(l) l.Contains("ModuloNumero=2; VP1Mese=; VP1Trimestre=4;") AndAlso l.Contains("; VP13=100; ") AndAlso l.EndsWith("VP14Credito=380; VP14Versare=0")))
     End Sub
 

@@ -515,6 +515,75 @@ Public Class TelematicoLiquidazioneIvaLogic
 	End Function
 
 
+	''' <summary>
+	''' Scrive la testata e i moduli caricati come file telematico della comunicazione delle
+	''' liquidazioni periodiche IVA; gli elementi vuoti sono omessi.
+	''' </summary>
+	Public Function ScriviTelematico(ByVal PrmFileOutput As String) As eResult
+		Try
+			Dim iv As XNamespace = "urn:www.agenziaentrate.gov.it:specificheTecniche:sco:ivp"
+			' Un valore vuoto o zero omette l'elemento; gli importi hanno due decimali con la virgola.
+			Dim campo = Function(nome As String, valore As Object) If(valore Is Nothing OrElse valore.ToString() = "" OrElse valore.ToString() = "0", Nothing, New XElement(iv + nome, valore))
+			Dim importo = Function(nome As String, valore As Double) If(valore < 0.01, Nothing, New XElement(iv + nome, valore.ToString("0.00", Globalization.CultureInfo.GetCultureInfo("it-IT"))))
+
+			Dim frontespizio As New XElement(iv + "Frontespizio",
+				campo("CodiceFiscale", CodiceFiscale),
+				campo("AnnoImposta", AnnoImposta),
+				campo("PartitaIVA", PartitaIva),
+				campo("PIVAControllante", PartitaIvaControllante),
+				campo("UltimoMese", UltimoMese),
+				campo("LiquidazioneGruppo", If(LiquidazioneGruppo, 1, 0)),
+				campo("CFDichiarante", CFDichiarante),
+				campo("CodiceCaricaDichiarante", If(String.IsNullOrEmpty(CFDichiarante), 0, CInt(CodiceCarica))),
+				campo("CodiceFiscaleSocieta", CodiceFiscaleSocietaDichiarante),
+				New XElement(iv + "FirmaDichiarazione", If(FirmaDichiarante, 1, 0)))
+			If Not String.IsNullOrEmpty(CFIncaricato) Then
+				frontespizio.Add(campo("CFIntermediario", CFIncaricato),
+					campo("ImpegnoPresentazione", CInt(ImpegnoPresentazione)),
+					campo("DataImpegno", DataImpegno.ToString("ddMMyyyy")),
+					campo("FirmaIntermediario", If(FirmaIncaricato, 1, 0)))
+			End If
+
+			' IvaDovuta o IvaCredito, ImportoDaVersare o ImportoACredito secondo il segno della differenza.
+			Dim datiContabili As New XElement(iv + "DatiContabili",
+				ListaModuli.Select(Function(m, i) New XElement(iv + "Modulo",
+					New XElement(iv + "NumeroModulo", i + 1),
+					campo("Mese", m.Mese),
+					campo("Trimestre", m.TrimestreTelematico),
+					campo("Subfornitura", If(m.SubFornitura = "X", 1, 0)),
+					campo("EventiEccezionali", m.EventiEccezionali),
+					importo("TotaleOperazioniAttive", m.TotaleOperazioniAttive),
+					importo("TotaleOperazioniPassive", m.TotaleOperazioniPassive),
+					importo("IvaEsigibile", m.IvaEsigibile),
+					importo("IvaDetratta", m.IvaDetratta),
+					importo("IvaDovuta", m.IvaDovuta - m.IvaCredito),
+					importo("IvaCredito", m.IvaCredito - m.IvaDovuta),
+					importo("DebitoPrecedente", m.DebitoPrecedente),
+					importo("CreditoPeriodoPrecedente", m.CreditoPeriodoPrecedente),
+					importo("CreditoAnnoPrecedente", m.CreditoAnnoPrecedente),
+					importo("VersamentiAutoUE", m.VersamentiAutoUE),
+					importo("CreditiImposta", m.CreditiImposta),
+					importo("InteressiDovuti", m.InteressiDovuti),
+					If(m.Acconto < 0.01, Nothing, campo("Metodo", m.MetodoUtilizzato)),
+					importo("Acconto", m.Acconto),
+					importo("ImportoDaVersare", m.ImportoDaVersare - m.ImportoACredito),
+					importo("ImportoACredito", m.ImportoACredito - m.ImportoDaVersare))))
+
+			Dim fornitura As New XDocument(New XDeclaration("1.0", "UTF-8", Nothing),
+				New XElement(iv + "Fornitura",
+					New XAttribute(XNamespace.Xmlns + "iv", iv),
+					New XAttribute(XNamespace.Xmlns + "ds", "http://www.w3.org/2000/09/xmldsig#"),
+					New XElement(iv + "Intestazione", New XElement(iv + "CodiceFornitura", "IVP18")),
+					New XElement(iv + "Comunicazione", New XAttribute("identificativo", "00001"), frontespizio, datiContabili)))
+			fornitura.Save(PrmFileOutput)
+		Catch ex As Exception
+			Return eResult.GenericError
+		End Try
+
+		Return eResult.OK
+	End Function
+
+
 	Public Function Arrotonda(ByVal PrmValoreDaArrotondare As Double, ByVal PrmNumDec As Integer, Optional ByVal PrmImportoArrotondamento As Object = Nothing) As Double
 
 		Dim stepArrotondamento As Decimal

@@ -8,8 +8,6 @@
 ' Only the members that the report framework calls are here.
 Imports System.Collections.ObjectModel
 Imports System.IO
-Imports System.Text
-Imports System.Xml.Linq
 Imports CrystalDecisions.Shared
 Imports CrystalDecisions.ReportAppServer.DataDefModel
 

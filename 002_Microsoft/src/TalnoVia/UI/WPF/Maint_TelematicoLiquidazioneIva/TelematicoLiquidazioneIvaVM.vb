@@ -27,6 +27,7 @@ Namespace TalnoVia.UI.WPF.Maint_TelematicoLiquidazioneIva
             CommandExit = New CommandRelay(AddressOf commandExitExecute, Nothing)
             CommandSelectPrinter = New CommandRelay(AddressOf commandSelectPrinterExecute, Nothing)
             CommandPrint = New CommandRelay(AddressOf commandPrintExecute, Function(p) Not String.IsNullOrEmpty(PrinterName))
+            CommandTelematico = New CommandRelay(AddressOf commandTelematicoExecute, Nothing)
         End Sub
 
         Public ReadOnly Property Titolo As String
@@ -149,6 +150,7 @@ Namespace TalnoVia.UI.WPF.Maint_TelematicoLiquidazioneIva
 
         Public Property CommandSelectPrinter As ICommandAncestor
         Public Property CommandPrint As ICommandAncestor
+        Public Property CommandTelematico As ICommandAncestor
 
         ''' <summary>
         ''' Sceglie la stampante: Annulla lascia quella scelta prima.
@@ -175,6 +177,28 @@ Namespace TalnoVia.UI.WPF.Maint_TelematicoLiquidazioneIva
         End Function
 
         Public Property CommandExit As ICommandAncestor
+
+        ''' <summary>
+        ''' Controlla i codici e scrive il file telematico in Common.FileOutput.
+        ''' </summary>
+        Private Function commandTelematicoExecute(ByVal parameter As Object) As Object
+            Dim codici As New Dictionary(Of String, Boolean) From {
+                {"Codice fiscale", _logic.CheckupFiscalCode(_logic.CodiceFiscale)},
+                {"Codice fiscale del dichiarante", _logic.CheckupFiscalCode(_logic.CFDichiarante)},
+                {"Codice fiscale della societa' dichiarante", _logic.CheckupFiscalCode(_logic.CodiceFiscaleSocietaDichiarante)},
+                {"Codice fiscale dell'incaricato", _logic.CheckupFiscalCode(_logic.CFIncaricato)},
+                {"Partita IVA", _logic.CheckupPartitaIva(_logic.PartitaIva)},
+                {"Partita IVA della controllante", String.IsNullOrEmpty(_logic.PartitaIvaControllante) OrElse _logic.CheckupPartitaIva(_logic.PartitaIvaControllante)}}
+            Dim errato As String = codici.FirstOrDefault(Function(c) Not c.Value).Key
+            If errato IsNot Nothing Then
+                MsgBox(errato & " non valido: il file telematico non e' stato scritto.", MsgBoxStyle.Exclamation, "Telematico Liquidazioni Iva")
+            ElseIf _logic.ScriviTelematico(Common.FileOutput) = eResult.OK Then
+                MsgBox("File telematico scritto in " & Common.FileOutput, MsgBoxStyle.Information, "Telematico Liquidazioni Iva")
+            Else
+                MsgBox("Impossibile scrivere il file telematico " & Common.FileOutput, MsgBoxStyle.Critical, "Telematico Liquidazioni Iva")
+            End If
+            Return Nothing
+        End Function
 
         Private Function commandExitExecute(ByVal parameter As Object) As Object
             Window.GetWindow(_page).Close()
