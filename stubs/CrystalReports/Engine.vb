@@ -17,7 +17,7 @@ Namespace CrystalDecisions.CrystalReports.Engine
         Implements IDisposable
 
         ''' <summary>Lines of the text rendering on one page.</summary>
-        Public Const LinesPerPage As Integer = 60
+        Friend Const LinesPerPage As Integer = 60
 
         Private _name As String
         Private _isLoaded As Boolean
