@@ -31,6 +31,9 @@ Class Application
             End If
         Next
 
+        ' WPF elements take the machine's culture for amounts typed and shown (it-IT: 1.234,56).
+        FrameworkElement.LanguageProperty.OverrideMetadata(GetType(FrameworkElement), New FrameworkPropertyMetadata(Markup.XmlLanguage.GetLanguage(Globalization.CultureInfo.CurrentCulture.IetfLanguageTag)))
+
         Dim TelematicoLiquidazioneIvaWin As TelematicoLiquidazioneIva_Win = New TelematicoLiquidazioneIva_Win()
         ' ShowDialog blocks here until the window is closed.
         TelematicoLiquidazioneIvaWin.ShowDialog()
