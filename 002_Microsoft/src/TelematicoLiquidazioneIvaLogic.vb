@@ -322,14 +322,14 @@ Public Class TelematicoLiquidazioneIvaLogic
 
 		' A blank or missing file path leaves an empty header and list and still returns OK.
 		If Not String.IsNullOrEmpty(FileInput) And File.Exists(FileInput) Then
-			Dim SR As StreamReader = New StreamReader(FileInput)
+			Using SR As StreamReader = New StreamReader(FileInput)
 			Dim riga As String()
 
 			While Not SR.EndOfStream
 				riga = SR.ReadLine().Split(New Char() {";"c})
 				' A row whose first field is CODICEFISCALE, in any letter case, is a column-title
-				' row and is skipped.
-				If Not riga(0).ToUpper = "CODICEFISCALE" Then
+				' row and is skipped, and so is a blank line.
+				If riga.Length > 1 AndAlso Not riga(0).ToUpper = "CODICEFISCALE" Then
 					' Header fields come only from the first data row; later rows only add
 					' modules, so their columns 0 to 15 are ignored.
 					If String.IsNullOrEmpty(TestataTelematico.CodiceFiscale) Then
@@ -433,6 +433,7 @@ Public Class TelematicoLiquidazioneIvaLogic
 					If moduloTemp.CreditoPeriodoPrecedente < 0 Then moduloTemp.CreditoPeriodoPrecedente *= -1
 
 					moduloTemp.CreditoAnnoPrecedente = CDbl(riga(29).Trim)
+					If moduloTemp.CreditoAnnoPrecedente < 0 Then moduloTemp.CreditoAnnoPrecedente *= -1
 					moduloTemp.VersamentiAutoUE = CDbl(riga(30).Trim)
 					moduloTemp.CreditiImposta = CDbl(riga(31).Trim)
 					If moduloTemp.CreditiImposta < 0 Then moduloTemp.CreditiImposta *= -1
@@ -453,6 +454,7 @@ Public Class TelematicoLiquidazioneIvaLogic
 
 				End If
 			End While
+			End Using
 
 		End If
 

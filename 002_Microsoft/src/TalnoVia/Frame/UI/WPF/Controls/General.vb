@@ -27,10 +27,11 @@ End Namespace
 Module General
     ''' <summary>
     ''' Returns the text of the first DescriptionAttribute on the enum field, or the constant's name
-    ''' when it has none.
+    ''' when it has none. A value that is no single constant, such as combined flags, gives its text.
     ''' </summary>
     Public Function GetEnumDescription(ByVal EnumConstant As [Enum]) As String
         Dim fi As Reflection.FieldInfo = EnumConstant.GetType().GetField(EnumConstant.ToString())
+        If fi Is Nothing Then Return EnumConstant.ToString()
         Dim attr() As DescriptionAttribute = DirectCast(fi.GetCustomAttributes(GetType(DescriptionAttribute), False), DescriptionAttribute())
         If attr.Length > 0 Then
             Return attr(0).Description
