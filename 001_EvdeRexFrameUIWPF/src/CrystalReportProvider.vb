@@ -254,7 +254,7 @@ Public Class CrystalReportProvider
                                 End If
                             Catch ex As Exception
                                 If Me.ReportSettings.ThrowErrors Then
-                                    Throw New ReportException(ReportExceptionType.AssignDataSourceFailed, "Errore nell'assegnazione delle fonti dati per il subreport """ & Source.Key & """." & vbLf & vbLf & ex.Message, ex.InnerException)
+                                    Throw New ReportException(ReportExceptionType.AssignDataSourceFailed, "Errore nell'assegnazione delle fonti dati per il subreport """ & Source.Key & """." & vbLf & vbLf & ex.Message, ex)
                                 End If
                             End Try
                         Else
@@ -262,7 +262,7 @@ Public Class CrystalReportProvider
                                 ReportDocument.SetDataSource(Source.Value)
                             Catch ex As Exception
                                 If Me.ReportSettings.ThrowErrors Then
-                                    Throw New ReportException(ReportExceptionType.AssignDataSourceFailed, "Errore nell'assegnazione delle fonti dati per il report """ & Source.Key & """." & vbLf & vbLf & ex.Message, ex.InnerException)
+                                    Throw New ReportException(ReportExceptionType.AssignDataSourceFailed, "Errore nell'assegnazione delle fonti dati per il report """ & Source.Key & """." & vbLf & vbLf & ex.Message, ex)
                                 End If
                             End Try
                         End If
@@ -279,7 +279,7 @@ Public Class CrystalReportProvider
                                 End If
                             Catch ex As Exception
                                 If Me.ReportSettings.ThrowErrors Then
-                                    Throw New ReportException(ReportExceptionType.AssignDataSourceFailed, "Errore nell'assegnazione delle fonti dati per il subreport """ & Source.Key & """." & vbLf & vbLf & ex.Message, ex.InnerException)
+                                    Throw New ReportException(ReportExceptionType.AssignDataSourceFailed, "Errore nell'assegnazione delle fonti dati per il subreport """ & Source.Key & """." & vbLf & vbLf & ex.Message, ex)
                                 End If
                             End Try
                         Else
@@ -287,7 +287,7 @@ Public Class CrystalReportProvider
                                 ReportDocument.SetDataSource(Source.Value)
                             Catch ex As Exception
                                 If Me.ReportSettings.ThrowErrors Then
-                                    Throw New ReportException(ReportExceptionType.AssignDataSourceFailed, "Errore nell'assegnazione delle fonti dati per il report """ & Source.Key & """." & vbLf & vbLf & ex.Message, ex.InnerException)
+                                    Throw New ReportException(ReportExceptionType.AssignDataSourceFailed, "Errore nell'assegnazione delle fonti dati per il report """ & Source.Key & """." & vbLf & vbLf & ex.Message, ex)
                                 End If
                             End Try
                         End If
@@ -444,7 +444,7 @@ Public Class CrystalReportProvider
                         Next
                     Catch ex As Exception
                         If Me.ReportSettings.ThrowErrors Then
-                            Throw New ReportException(ReportExceptionType.AssignParameterFailed, "Errore nell'assegnazione dell` ordinamento """ & field.Name & """" & vbLf & " Valore: " & field.Value.ToString() & vbLf & " Sottoreport: " & field.ReportToLink & vbLf & vbLf & ex.Message, ex.InnerException)
+                            Throw New ReportException(ReportExceptionType.AssignParameterFailed, "Errore nell'assegnazione dell` ordinamento """ & field.Name & """" & vbLf & " Valore: " & Convert.ToString(field.Value) & vbLf & " Sottoreport: " & field.ReportToLink & vbLf & vbLf & ex.Message, ex.InnerException)
                         End If
                     End Try
                 Else
@@ -464,7 +464,7 @@ Public Class CrystalReportProvider
 
                     Catch ex As Exception
                         If Me.ReportSettings.ThrowErrors Then
-                            Throw New ReportException(ReportExceptionType.AssignParameterFailed, "Errore nell'assegnazione dell`ordinamento  """ & field.Name & """" & vbLf & " Valore: " & field.Value.ToString() & vbLf & vbLf & ex.Message, ex.InnerException)
+                            Throw New ReportException(ReportExceptionType.AssignParameterFailed, "Errore nell'assegnazione dell`ordinamento  """ & field.Name & """" & vbLf & " Valore: " & Convert.ToString(field.Value) & vbLf & vbLf & ex.Message, ex.InnerException)
                         End If
                     End Try
                 End If
