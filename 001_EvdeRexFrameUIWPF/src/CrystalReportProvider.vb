@@ -179,8 +179,8 @@ Public Class CrystalReportProvider
         Dim sfsetter As System.Reflection.MethodInfo = sortclass_type.GetMethod("set_SortField", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.Public)
         ' The new sort wraps the engine-side field behind the given FieldDefinition. Adding it to
         ' the RasSorts list is what makes it appear in DataDefinition.SortFields.
-        Dim _fd As Object = fd.GetType.GetMethod("get_RasField", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(fd, Type.EmptyTypes)
-        sfsetter.Invoke(sortclass, New Object() {_fd})
+        Dim rasField As Object = fd.GetType.GetMethod("get_RasField", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(fd, Type.EmptyTypes)
+        sfsetter.Invoke(sortclass, New Object() {rasField})
         adder.Invoke(ras, New Object() {sortclass})
         returnOk = True
         Return returnOk
@@ -381,29 +381,29 @@ Public Class CrystalReportProvider
                 Else
                     Try
                         'Cerco il campo nel report master
-                        For Each Field2 As FormulaFieldDefinition In ReportDocument.DataDefinition.FormulaFields
-                            If Field2.Name.Equals(field.Name, StringComparison.OrdinalIgnoreCase) Then
+                        For Each f As FormulaFieldDefinition In ReportDocument.DataDefinition.FormulaFields
+                            If f.Name.Equals(field.Name, StringComparison.OrdinalIgnoreCase) Then
                                 If field.Type = ReportFieldType.FIELD_NUMBER Then
                                     'setto il valore del dato
                                     'prima di settarlo svuoto la formula,altrimenti errore di validazione 
-                                    Field2.Text = String.Empty
+                                    f.Text = String.Empty
                                     'in caso Value sia nulla uscendo lascio la formula vuota, verrà stampato null.
                                     If field.Value Is Nothing Then
                                         Exit For
                                     End If
                                     'Il field value deve essere formattato nella cuture info del report( en-GB, occhio La C ultima è maiuscola) , NON nella cuture info delle impostazioni internazionali del formtatore.
                                     If TypeOf field.Value Is IConvertible Then
-                                        Field2.Text = CType(field.Value, IConvertible).ToString(_rptCultureInfo)
+                                        f.Text = CType(field.Value, IConvertible).ToString(_rptCultureInfo)
                                     Else
-                                        Field2.Text = field.Value.ToString()
+                                        f.Text = field.Value.ToString()
                                     End If
                                 Else
                                     ' Aggiunto per gestire le virgolette nel testo da stampare. Sostituisco le singole virgolette in doppie virgolette, come da string constant di CR.
                                     Dim valAsString As String = If(field.Value IsNot Nothing, field.Value.ToString().Replace("'", "''"), String.Empty)
                                     If field.Type = ReportFieldType.FIELD_LIST Then
-                                        Field2.Text = Convert.ToString("{") & valAsString & "}"
+                                        f.Text = Convert.ToString("{") & valAsString & "}"
                                     Else
-                                        Field2.Text = String.Format("'{0}'", valAsString)
+                                        f.Text = String.Format("'{0}'", valAsString)
                                     End If
                                 End If
                                 Exit For

@@ -87,10 +87,10 @@ Public Class ReportDataSourceDatabase
     ''' Argument order is server, database, user, password. The values are stored through the public
     ''' properties.
     ''' </summary>
-    Public Sub New(server__1 As String, database__2 As String, userName__3 As String, password__4 As String)
-        Database = database__2
-        Server = server__1
-        Username = userName__3
-        Password = password__4
+    Public Sub New(server As String, database As String, userName As String, password As String)
+        Me.Database = database
+        Me.Server = server
+        Me.Username = userName
+        Me.Password = password
     End Sub
 End Class

@@ -341,8 +341,8 @@ Public Class ReportPrintBaseLogic(Of T)
     ''' engine. That virtual call runs before a derived class's field initializers and constructor
     ''' body, so an override must not depend on state they set.
     ''' </summary>
-    Public Sub New(fatherContext__1 As String)
-        FatherContext = fatherContext__1
+    Public Sub New(fatherContext As String)
+        Me.FatherContext = fatherContext
         PrinterName = String.Empty
         ReportTitle = DEFAULT_REPORT_TITLE
         ClausolaWhere = String.Empty
