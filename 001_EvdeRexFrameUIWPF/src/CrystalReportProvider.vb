@@ -360,7 +360,7 @@ Public Class CrystalReportProvider
                                             ' Aggiunto per gestire le virgolette nel testo da stampare. Sostituisco le singole virgolette in doppie virgolette, come da string constant di CR.
                                             Dim valAsString As String = If(field.Value IsNot Nothing, field.Value.ToString().Replace("'", "''"), String.Empty)
                                             If field.Type = ReportFieldType.FIELD_LIST Then
-                                                f.Text = Convert.ToString("{") & valAsString & "}"
+                                                f.Text = "{" & valAsString & "}"
                                             Else
                                                 f.Text = String.Format("'{0}'", valAsString)
                                             End If
@@ -401,7 +401,7 @@ Public Class CrystalReportProvider
                                     ' Aggiunto per gestire le virgolette nel testo da stampare. Sostituisco le singole virgolette in doppie virgolette, come da string constant di CR.
                                     Dim valAsString As String = If(field.Value IsNot Nothing, field.Value.ToString().Replace("'", "''"), String.Empty)
                                     If field.Type = ReportFieldType.FIELD_LIST Then
-                                        f.Text = Convert.ToString("{") & valAsString & "}"
+                                        f.Text = "{" & valAsString & "}"
                                     Else
                                         f.Text = String.Format("'{0}'", valAsString)
                                     End If

@@ -296,7 +296,6 @@ Public Class ReportBasePanelVM
     ''' <returns>Resagione oppure Nulla</returns>
     ''' <remarks></remarks>
     Protected Overridable Function commandPreviewExecute(ByVal parameter As Object) As Object
-        Dim methodName As String = System.Reflection.MethodBase.GetCurrentMethod().DeclaringType.ToString()
         ' Preview needs only the report file; printer and copies are not checked.
         If Not checkReportBaseParameters() Then Return Nothing
 

@@ -352,9 +352,9 @@ Public Class ReportPrintBaseLogic(Of T)
         _actions = New Dictionary(Of String, ILogicAction)
         ' Each relay pairs an execute function with its can-execute predicate. The keys are the
         ' constants that the action properties read.
-        _actions(ACTION_PRINT) = New LogicActionRelay(New Func(Of Object, Object)(AddressOf actionPrintExecute), New Predicate(Of Object)(AddressOf actionPrintCanExecute))
-        _actions(ACTION_CONSOLIDA) = New LogicActionRelay(New Func(Of Object, Object)(AddressOf actionConsolidaExecute), New Predicate(Of Object)(AddressOf actionConsolidaCanExecute))
-        _actions(ACTION_REFRESH) = New LogicActionRelay(New Func(Of Object, Object)(AddressOf actionRefreshExecute), New Predicate(Of Object)(AddressOf actionRefreshCanExecute))
+        _actions(ACTION_PRINT) = New LogicActionRelay(AddressOf actionPrintExecute, AddressOf actionPrintCanExecute)
+        _actions(ACTION_CONSOLIDA) = New LogicActionRelay(AddressOf actionConsolidaExecute, AddressOf actionConsolidaCanExecute)
+        _actions(ACTION_REFRESH) = New LogicActionRelay(AddressOf actionRefreshExecute, AddressOf actionRefreshCanExecute)
         OnAssignReportProvider()
     End Sub
 
@@ -456,7 +456,8 @@ Public Class ReportPrintBaseLogic(Of T)
         For Each sStringaSele In arrSelezioni
             Dim sSelStringa As String = String.Empty
             If lstStringheSelezione.Count > iContatoreStringhe Then
-                sSelStringa = lstStringheSelezione(Math.Max(System.Threading.Interlocked.Increment(iContatoreStringhe), iContatoreStringhe - 1))
+                iContatoreStringhe += 1
+                sSelStringa = lstStringheSelezione(iContatoreStringhe)
             End If
             AssignExtraField(sStringaSele, sSelStringa)
         Next
@@ -482,7 +483,7 @@ Public Class ReportPrintBaseLogic(Of T)
         iContatoreStringhe = 0
         For Each sStringaSele In arrOrd
             Dim sSelStringa As String = String.Empty
-            AssignExtraField((sStringaSele), sSelStringa)
+            AssignExtraField(sStringaSele, sSelStringa)
         Next
 
         ' This is added last, after OnAssignReportSettings copied ReportTitle into
@@ -549,8 +550,8 @@ Public Class ReportPrintBaseLogic(Of T)
     ''' </summary>
     Protected Overridable Function BuildSQLQuery(tabella As String, clausolaWhere As String, clausolaOrderBy As String) As String
         Dim selectSQL As String = String.Empty
-        If Not String.IsNullOrEmpty(clausolaWhere) Then selectSQL &= Convert.ToString(" WHERE ") & clausolaWhere
-        If TipoOrdinamenti = 3 AndAlso Not String.IsNullOrEmpty(clausolaOrderBy) Then selectSQL &= Convert.ToString(" ORDER BY ") & clausolaOrderBy
+        If Not String.IsNullOrEmpty(clausolaWhere) Then selectSQL &= " WHERE " & clausolaWhere
+        If TipoOrdinamenti = 3 AndAlso Not String.IsNullOrEmpty(clausolaOrderBy) Then selectSQL &= " ORDER BY " & clausolaOrderBy
         Return String.Format("select * from {0}{1}", tabella, selectSQL)
     End Function
 
@@ -559,8 +560,8 @@ Public Class ReportPrintBaseLogic(Of T)
     ''' </summary>
     Protected Overridable Function BuildHQLQuery(entita As String, clausolaWhere As String, clausolaOrderBy As String) As String
         Dim selectSQL As String = String.Empty
-        If Not String.IsNullOrEmpty(clausolaWhere) Then selectSQL &= Convert.ToString(" WHERE ") & clausolaWhere
-        If TipoOrdinamenti = 3 AndAlso Not String.IsNullOrEmpty(clausolaOrderBy) Then selectSQL &= Convert.ToString(" ORDER BY ") & clausolaOrderBy
+        If Not String.IsNullOrEmpty(clausolaWhere) Then selectSQL &= " WHERE " & clausolaWhere
+        If TipoOrdinamenti = 3 AndAlso Not String.IsNullOrEmpty(clausolaOrderBy) Then selectSQL &= " ORDER BY " & clausolaOrderBy
         Return String.Format("from {0}{1}", entita, selectSQL)
     End Function
 
