@@ -1,3 +1,6 @@
+' Common.FileInput is shared by every test that loads a settlement, so the test classes run one at a time.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>
 ''' Writes a settlement CSV as the host program does and loads it through the program's logic.
 ''' </summary>
