@@ -278,25 +278,25 @@ Public Class TelematicoLiquidazioneIvaLogic
 			' amounts keep their previous values.
 			If Not (item.Trimestre = "5" And
 				Not item.SubFornitura = "X") Then
-				Dim dbd As Double
+				Dim saldo As Double
 
 				' Credits are subtracted here, so GetLiquidazioni stores them as positive amounts
 				' beforehand. For example, IvaDovuta 1000, CreditoPeriodoPrecedente 300 and
 				' Acconto 200, with the rest 0, give 500 to pay. Arrotonda cuts the total to cents
 				' rather than rounding it.
-				dbd = Arrotonda(item.IvaDovuta - item.IvaCredito +
+				saldo = Arrotonda(item.IvaDovuta - item.IvaCredito +
 									 item.DebitoPrecedente + item.InteressiDovuti -
 									 item.CreditiImposta -
 									 item.CreditoPeriodoPrecedente - item.CreditoAnnoPrecedente -
 									 item.VersamentiAutoUE - item.Acconto, 2)
 				' At most one of the two amounts is non-zero, and a negative balance is stored as
 				' a positive credit.
-				If dbd > 0 Then
-					item.ImportoDaVersare = dbd
+				If saldo > 0 Then
+					item.ImportoDaVersare = saldo
 					item.ImportoACredito = 0
-				ElseIf dbd < 0 Then
+				ElseIf saldo < 0 Then
 					item.ImportoDaVersare = 0
-					item.ImportoACredito = Math.Abs(dbd)
+					item.ImportoACredito = Math.Abs(saldo)
 				Else
 					item.ImportoDaVersare = 0
 					item.ImportoACredito = 0
