@@ -20,7 +20,7 @@ Public Class PrinterTextOptions_Win
     Me.DataContext = _vm
 
     ' Closing from the title bar also runs this handler, without going through OK or Cancel.
-    AddHandler Me.Closing, New System.ComponentModel.CancelEventHandler(AddressOf Me.OK_Win_Closing)
+    AddHandler Me.Closing, AddressOf Me.OK_Win_Closing
 
   End Sub
 

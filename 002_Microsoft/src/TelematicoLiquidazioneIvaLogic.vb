@@ -612,11 +612,9 @@ Public Class TelematicoLiquidazioneIvaLogic
 			'PrmImportoArrotondamento>=.1
 
 			sogliaArrotondamento = PrmImportoArrotondamento
-			Dim tmpDecimal As Decimal = PrmImportoArrotondamento / 10.0
 
 		Else
 			stepArrotondamento = New Decimal(1.0 / (10 ^ PrmNumDec))
-			Dim tmpDecimal As Decimal = New Decimal(1.0 / (10 ^ (PrmNumDec + 1)))
 
 			sogliaArrotondamento = stepArrotondamento
 		End If
@@ -643,7 +641,6 @@ Public Class TelematicoLiquidazioneIvaLogic
 			' first stops a quotient such as 1234.9999999999999999 from losing a whole step.
 			f = Math.Truncate(Math.Round(lp_valore / sogliaArrotondamento, 15))
 			resto = (lp_valore) Mod (sogliaArrotondamento)
-			f = Math.Truncate(Math.Round(lp_valore / sogliaArrotondamento, 15))
 			valoreadattato = (segno * f * sogliaArrotondamento)
 			returnVal = CDbl(valoreadattato)
 		End If
@@ -654,7 +651,7 @@ Public Class TelematicoLiquidazioneIvaLogic
 	Function CheckupFiscalCode(ByVal PrmCodice As String) As Boolean
 
 		Dim codiceCorretto As Boolean
-		Dim tabOddVal As Object = New Integer() {1, 0, 5, 7, 9, 13, 15, 17, 19, 21, 2, 4, _
+		Dim tabOddVal As Integer() = {1, 0, 5, 7, 9, 13, 15, 17, 19, 21, 2, 4, _
 		 18, 20, 11, 3, 6, 8, 12, 14, 16, 10, 22, 25, 24, 23}
 		Dim ch As String
 		Dim valore As Decimal
@@ -669,7 +666,7 @@ Public Class TelematicoLiquidazioneIvaLogic
 
 		' A code made only of digits is checked as an 11-digit VAT number instead.
 		If IsNumeric(PrmCodice) Then
-			codiceCorretto = CheckupPartitaIva((PrmCodice))
+			codiceCorretto = CheckupPartitaIva(PrmCodice)
 		Else
 			If PrmCodice.Trim.Length = 0 Then 'lasciando il campo vuoto facendo ricerca non devo mandare l'avviso di un codice fiscale errato
 				codiceCorretto = True
@@ -708,10 +705,10 @@ Public Class TelematicoLiquidazioneIvaLogic
 					valore = Asc(ch)
 					If valore >= Asc("0") And valore <= Asc("9") Then
 						valore = valore - Asc("0")
-						valore = CDbl(tabOddVal(valore))
+						valore = tabOddVal(valore)
 					ElseIf valore >= Asc("A") And valore <= Asc("Z") Then
 						valore = valore - Asc("A")
-						valore = CDbl(tabOddVal(valore))
+						valore = tabOddVal(valore)
 					Else
 						codiceCorretto = False
 						Exit Function

@@ -28,7 +28,7 @@ Public Class TelematicoLiquidazioneIva_Page
             _vm = New TelematicoLiquidazioneIvaVM(Me)
             Me.DataContext = _vm
 
-            AddHandler lstModuli.BeginningEdit, New EventHandler(Of DataGridBeginningEditEventArgs)(AddressOf RowModule_BeginningEdit)
+            AddHandler lstModuli.BeginningEdit, AddressOf RowModule_BeginningEdit
 
         Catch ex As Exception
             MsgBox(ex.Message)
@@ -43,13 +43,6 @@ Public Class TelematicoLiquidazioneIva_Page
     Private Sub RowModule_BeginningEdit(sender As Object, e As DataGridBeginningEditEventArgs)
 
         If _vm Is Nothing OrElse _vm.CurrentItemModule Is Nothing OrElse e.Column Is Nothing Then Exit Sub
-
-        Dim mouseClick As Boolean
-        If TypeOf e.EditingEventArgs Is MouseButtonEventArgs Then
-            mouseClick = CType(e.EditingEventArgs, MouseButtonEventArgs).ButtonState = MouseButtonState.Pressed
-        Else
-            mouseClick = False
-        End If
 
         If e.Column.DisplayIndex = 14 Then
             setGridColumnEditingTemplate()
@@ -93,7 +86,7 @@ Public Class TelematicoLiquidazioneIva_Page
     Private Sub DataGridCell_PreviewMouseLeftButtonDown(ByVal sender As Object, ByVal e As System.Windows.Input.MouseButtonEventArgs)
 
         Dim dataGridCell As DataGridCell = TryCast(sender, DataGridCell)
-        Dim dataGrid As DataGrid = TryCast((TryCast(dataGridCell.Parent, DataGrid)), DataGrid)
+        Dim dataGrid As DataGrid = TryCast(dataGridCell.Parent, DataGrid)
         If dataGrid Is Nothing AndAlso dataGridCell IsNot Nothing Then
             dataGrid = UIHelper.TryFindParent(Of DataGrid)(dataGridCell)
         End If

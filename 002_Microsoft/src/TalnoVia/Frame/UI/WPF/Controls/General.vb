@@ -16,8 +16,8 @@ Namespace TalnoVia.Frame.UI.WPF.Controls
             If e.Text <> String.Empty Then
                 Dim c As Char = Convert.ToChar(e.Text)
                 ' Digits, the first character of the current culture's currency decimal separator
-                ' and character code 45 pass. Everything else is dropped.
-                If (Not Char.IsDigit(c)) AndAlso Not c.Equals(Convert.ToChar(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator.ToString())) AndAlso Not c.Equals(Convert.ToChar(45)) Then
+                ' and the minus sign pass. Everything else is dropped.
+                If (Not Char.IsDigit(c)) AndAlso Not c.Equals(Convert.ToChar(Globalization.CultureInfo.CurrentCulture.NumberFormat.CurrencyDecimalSeparator)) AndAlso Not c.Equals("-"c) Then
                     e.Handled = True
                 End If
             End If
