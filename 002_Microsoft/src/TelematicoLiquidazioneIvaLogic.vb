@@ -406,7 +406,7 @@ Public Class TelematicoLiquidazioneIvaLogic
 					If Not String.IsNullOrEmpty(riga(20).Trim) AndAlso IsNumeric(riga(20).Trim) Then
 						' Only 0, 1 and 9 match eTelematicoLiquidazioneIvaEventiEccezionali; any
 						' other number falls back to Nessuno.
-						If CDbl(riga(20).Trim) = 0.0 Or CDbl(riga(20).Trim) = 1.0 Or CDbl(riga(20).Trim) = 9.0 Then
+						If CDbl(riga(20).Trim) = eTelematicoLiquidazioneIvaEventiEccezionali.Nessuno Or CDbl(riga(20).Trim) = eTelematicoLiquidazioneIvaEventiEccezionali.VittimeRichiesteEstorsive Or CDbl(riga(20).Trim) = eTelematicoLiquidazioneIvaEventiEccezionali.Altri Then
 							moduloTemp.EventiEccezionali = riga(20).Trim
 						Else
 							moduloTemp.EventiEccezionali = eTelematicoLiquidazioneIvaEventiEccezionali.Nessuno
