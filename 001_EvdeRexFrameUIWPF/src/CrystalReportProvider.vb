@@ -244,13 +244,13 @@ Public Class CrystalReportProvider
                         ' A key that is empty or "DEFAULT" (any case) binds the source to the main
                         ' report. Any other key is treated as a subreport name. A Nothing key is
                         ' skipped.
-                        If Not (String.IsNullOrEmpty(Source.Key.ToString())) AndAlso Not (Source.Key.ToString().ToUpper().Equals(DefaultDataReport)) Then  'verifica se il dato deve essere associato al report(quindi non è un report a cui non sia stato associato un datasource) o a un subreport
+                        If Not (String.IsNullOrEmpty(Source.Key)) AndAlso Not (Source.Key.ToUpper().Equals(DefaultDataReport)) Then  'verifica se il dato deve essere associato al report(quindi non è un report a cui non sia stato associato un datasource) o a un subreport
                             Try
                                 ' When no subreport matches the key, the source is skipped
                                 ' silently. With ThrowErrors off, assignment failures are
                                 ' swallowed as well.
-                                If VerifySubreports(Source.Key.ToString()) Then
-                                    ReportDocument.Subreports(Source.Key.ToString()).SetDataSource(Source.Value)
+                                If VerifySubreports(Source.Key) Then
+                                    ReportDocument.Subreports(Source.Key).SetDataSource(Source.Value)
                                 End If
                             Catch ex As Exception
                                 If Me.ReportSettings.ThrowErrors Then
@@ -272,10 +272,10 @@ Public Class CrystalReportProvider
                 Dim dslist As IReportDataSourceDataSet = TryCast(Me.ReportSettings.DataSource, IReportDataSourceDataSet)
                 For Each Source As KeyValuePair(Of String, DataSet) In dslist.Sources
                     If Not Source.Key Is Nothing Then
-                        If Not (String.IsNullOrEmpty(Source.Key.ToString())) AndAlso Not (Source.Key.ToString().ToUpper().Equals(DefaultDataReport)) Then  'verifica se il dato deve essere associato al report(quindi non è un report a cui non sia stato associato un datasource) o a un subreport
+                        If Not (String.IsNullOrEmpty(Source.Key)) AndAlso Not (Source.Key.ToUpper().Equals(DefaultDataReport)) Then  'verifica se il dato deve essere associato al report(quindi non è un report a cui non sia stato associato un datasource) o a un subreport
                             Try
-                                If VerifySubreports(Source.Key.ToString()) Then
-                                    ReportDocument.Subreports(Source.Key.ToString()).SetDataSource(Source.Value)
+                                If VerifySubreports(Source.Key) Then
+                                    ReportDocument.Subreports(Source.Key).SetDataSource(Source.Value)
                                 End If
                             Catch ex As Exception
                                 If Me.ReportSettings.ThrowErrors Then
